@@ -601,10 +601,11 @@ Public Class claActBDCnt
                 ' by row. A duplicate key skips that row and the loop goes on.
                 Actualiza_datosCnt2()
             End While
-            FileClose(1)
-            cnnBDCnt.Close()
             cmdDatos.Dispose()
         Catch ex As Exception
+        Finally
+            FileClose(1)
+            cnnBDCnt.Close()
         End Try
     End Sub
     Private Sub Alta_CatMon()
@@ -624,10 +625,11 @@ Public Class claActBDCnt
                 strDatos = "INSERT INTO CntCatMon VALUES (" & PreparaStr(strCve) & "," & PreparaStr(strDes) & ")"
                 Actualiza_datosCnt2()
             End While
-            FileClose(1)
-            cnnBDCnt.Close()
             cmdDatos.Dispose()
         Catch ex As Exception
+        Finally
+            FileClose(1)
+            cnnBDCnt.Close()
         End Try
     End Sub
     ''' <summary>
@@ -668,10 +670,11 @@ Public Class claActBDCnt
                 strDatos = "INSERT INTO CntCatSat VALUES (" & PreparaStr(strCod) & "," & PreparaStr(strDes) & "," & PreparaStr(strRub) & "," & PreparaStr(strNiv) & ")"
                 Actualiza_datosCnt2()
             End While
-            FileClose(1)
-            cnnBDCnt.Close()
             cmdDatos.Dispose()
         Catch ex As Exception
+        Finally
+            FileClose(1)
+            cnnBDCnt.Close()
         End Try
     End Sub
     Private Sub Borra_CatSat()
@@ -750,10 +753,11 @@ Public Class claActBDCnt
                 strDatos = "INSERT INTO ChpSatBan VALUES (" & PreparaStr(strCve) & "," & PreparaStr(strNom) & "," & PreparaStr(strDes) & ")"
                 Actualiza_datosCnt2()
             End While
-            FileClose(1)
-            cnnBDCnt.Close()
             cmdDatos.Dispose()
         Catch ex As Exception
+        Finally
+            FileClose(1)
+            cnnBDCnt.Close()
         End Try
     End Sub
     Private Sub Borra_CatBanSat()

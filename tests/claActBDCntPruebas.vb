@@ -100,7 +100,7 @@ Public Class claActBDCntPruebas
             File.WriteAllLines(Path.Combine(strSat, "CatalogoMonedasSat" & strSufijo & ".csv"), {"USD," & strLarga})
             File.WriteAllLines(Path.Combine(strSat, "CatalogoMetodosPagoSat" & strSufijo & ".csv"), {"01,"})
         Next
-        File.WriteAllLines(Path.Combine(strSat, "CodigoAgrupadorSat.csv"), {"A,1,1," & strLarga})
+        File.WriteAllLines(Path.Combine(strSat, "CodigoAgrupadorSat.csv"), {"A,1,1," & strLarga, ""})
         File.WriteAllLines(Path.Combine(strSat, "CodigoAgrupadorSat2.csv"), {"1,1," & strLarga})
         Environment.SetEnvironmentVariable("programfiles", strDir)
 
