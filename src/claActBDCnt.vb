@@ -87,7 +87,13 @@ Public Class claActBDCnt
         Else
             strPF = System.Environment.GetEnvironmentVariable("programfiles")
         End If
-        Verifica_Version()
+        ' A step that throws, such as a loader whose file is missing, leaves its flag unset and
+        ' ends the upgrade with "True".
+        Try
+            Verifica_Version()
+        Catch ex As Exception
+            bolError = True
+        End Try
         ' The return value is the text of bolError: CStr(False) gives "False" when all 14 flags
         ' are set, and "True" otherwise.
         bolDllAutVersion = bolError
@@ -539,8 +545,8 @@ Public Class claActBDCnt
             ' CntCatSat_Sta is NULL for every row from this file. intTip stays 1 after this.
             intTip = 1
             ' Each loader truncates its table before reading. These second files replace the
-            ' earlier catalogs rather than merge with them, and a missing file throws after its
-            ' table is already empty.
+            ' earlier catalogs rather than merge with them, and a missing file throws before its
+            ' table is emptied.
             Alta_CatSat()
             strArch = strPF & "\Grupo VERTICE\Contabilidad\TxtSat\CatalogoBancosSat2.csv"
             Alta_CatBanSat()
@@ -577,13 +583,13 @@ Public Class claActBDCnt
     End Sub
     ''' <summary>
     ''' Borra_MetPag empties CntMetPag on its own connection before this method opens cnnBDCnt.
-    ''' FileOpen sits outside the Try, so a missing file throws to the caller after the table is
-    ''' already empty, and the step's flag is not written. Each line is "key,description". Text
+    ''' FileOpen runs first and outside the Try, so a missing file throws to the caller before the
+    ''' table is emptied, and the step's flag is not written. Each line is "key,description". Text
     ''' after a second comma is dropped.
     ''' </summary>
     Private Sub Alta_MetPag()
-        Borra_MetPag()
         FileOpen(1, strArch, OpenMode.Input)
+        Borra_MetPag()
         Try
             cnnBDCnt.ConnectionString = modstrcnnBDCnt
             cnnBDCnt.Open()
@@ -609,8 +615,8 @@ Public Class claActBDCnt
         End Try
     End Sub
     Private Sub Alta_CatMon()
-        Borra_CatMon()
         FileOpen(1, strArch, OpenMode.Input)
+        Borra_CatMon()
         Try
             cnnBDCnt.ConnectionString = modstrcnnBDCnt
             cnnBDCnt.Open()
@@ -637,8 +643,8 @@ Public Class claActBDCnt
     ''' "rubric,level,code,description". With intTip 1 it is "level,code,description".
     ''' </summary>
     Private Sub Alta_CatSat()
-        Borra_CatSat()
         FileOpen(1, strArch, OpenMode.Input)
+        Borra_CatSat()
         Try
             cnnBDCnt.ConnectionString = modstrcnnBDCnt
             cnnBDCnt.Open()
@@ -715,8 +721,8 @@ Public Class claActBDCnt
     ''' line then fails silently as a duplicate "000".
     ''' </summary>
     Private Sub Alta_CatBanSat()
-        Borra_CatBanSat()
         FileOpen(1, strArch, OpenMode.Input)
+        Borra_CatBanSat()
         Try
             cnnBDCnt.ConnectionString = modstrcnnBDCnt
             cnnBDCnt.Open()

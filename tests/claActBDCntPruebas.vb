@@ -96,9 +96,9 @@ Public Class claActBDCntPruebas
         Directory.CreateDirectory(strSat)
         Dim strLarga As String = New String("X"c, 200)
         For Each strSufijo As String In {"", "2"}
-            File.WriteAllLines(Path.Combine(strSat, "CatalogoBancosSat" & strSufijo & ".csv"), {"2,BANAMEX," & strLarga, "12,," & strLarga})
-            File.WriteAllLines(Path.Combine(strSat, "CatalogoMonedasSat" & strSufijo & ".csv"), {"USD," & strLarga})
-            File.WriteAllLines(Path.Combine(strSat, "CatalogoMetodosPagoSat" & strSufijo & ".csv"), {"01,"})
+            File.WriteAllLines(Path.Combine(strSat, "CatalogoBancosSat" & strSufijo & ".csv"), {"2,BANAMEX," & strLarga, "12,," & strLarga, "1234,BANCO"})
+            File.WriteAllLines(Path.Combine(strSat, "CatalogoMonedasSat" & strSufijo & ".csv"), {"USD," & strLarga, ""})
+            File.WriteAllLines(Path.Combine(strSat, "CatalogoMetodosPagoSat" & strSufijo & ".csv"), {"01,", "02"})
         Next
         File.WriteAllLines(Path.Combine(strSat, "CodigoAgrupadorSat.csv"), {"A,1,1," & strLarga, ""})
         File.WriteAllLines(Path.Combine(strSat, "CodigoAgrupadorSat2.csv"), {"1,1," & strLarga})
@@ -115,8 +115,9 @@ Public Class claActBDCntPruebas
     Public Sub AutVerCnt_SinArchivoDeCatalogoFallaEnElPasoOnce()
         Environment.SetEnvironmentVariable("programfiles", strDir)
 
-        Assert.ThrowsAny(Of Exception)(Function() New claActBDCnt().AutVerCnt(strCnn, strCnn))
+        Assert.Equal("True", New claActBDCnt().AutVerCnt(strCnn, strCnn))
 
         Assert.Equal({"11111111110000"}, Ejecutar("SELECT CntVersion_Vector FROM CntVersion"))
+        Assert.Equal({"280"}, Ejecutar("SELECT COUNT(*) FROM CntCatSat"))
     End Sub
 End Class
