@@ -595,13 +595,11 @@ Public Class claActBDCnt
             cnnBDCnt.Open()
             While EOF(1) = False
                 strLinea = LineInput(1)
-                ' This local array hides the class field strVector inside the loader, so splitting
-                ' a file line never touches the version vector.
-                Dim strVector() As String = Split(strLinea, ",")
-                strCve = strVector(0)
-                ' A line without a comma makes strVector(1) throw. The outer Catch then ends the
+                Dim strCampos() As String = Split(strLinea, ",")
+                strCve = strCampos(0)
+                ' A line without a comma makes strCampos(1) throw. The outer Catch then ends the
                 ' load at that line, and the rows inserted before it stay.
-                strDes = strVector(1)
+                strDes = strCampos(1)
                 strDatos = "INSERT INTO CntMetPag VALUES (" & PreparaStr(strCve) & "," & PreparaStr(strDes) & ")"
                 ' Actualiza_datosCnt2 runs on the connection opened above and swallows errors row
                 ' by row. A duplicate key skips that row and the loop goes on.
@@ -622,9 +620,9 @@ Public Class claActBDCnt
             cnnBDCnt.Open()
             While EOF(1) = False
                 strLinea = LineInput(1)
-                Dim strVector() As String = Split(strLinea, ",")
-                strCve = strVector(0).Trim
-                strDes = strVector(1).Trim
+                Dim strCampos() As String = Split(strLinea, ",")
+                strCve = strCampos(0).Trim
+                strDes = strCampos(1).Trim
                 If Len(strDes) > 80 Then
                     strDes = Mid(strDes, 1, 80)
                 End If
@@ -650,21 +648,21 @@ Public Class claActBDCnt
             cnnBDCnt.Open()
             While EOF(1) = False
                 strLinea = LineInput(1)
-                Dim strVector() As String = Split(strLinea, ",")
+                Dim strCampos() As String = Split(strLinea, ",")
                 ' intTip is class state set by the caller. Any value other than 0 or 1 leaves the
                 ' previous line's values in place and inserts them again, which then fails as a
                 ' duplicate key.
                 Select Case intTip
                     Case 0
-                        strRub = strVector(0).Trim
-                        strNiv = strVector(1).Trim
-                        strCod = strVector(2).Trim
-                        strDes = strVector(3).Trim
+                        strRub = strCampos(0).Trim
+                        strNiv = strCampos(1).Trim
+                        strCod = strCampos(2).Trim
+                        strDes = strCampos(3).Trim
                     Case 1
                         strRub = ""
-                        strNiv = strVector(0).Trim
-                        strCod = strVector(1).Trim
-                        strDes = strVector(2).Trim
+                        strNiv = strCampos(0).Trim
+                        strCod = strCampos(1).Trim
+                        strDes = strCampos(2).Trim
                 End Select
                 ' CntCatSat_Des is char(80). A 95-character description keeps its first 80
                 ' characters.
@@ -728,9 +726,9 @@ Public Class claActBDCnt
             cnnBDCnt.Open()
             While EOF(1) = False
                 strLinea = LineInput(1)
-                Dim strVector() As String = Split(strLinea, ",")
+                Dim strCampos() As String = Split(strLinea, ",")
                 Try
-                    strCve = strVector(0).Trim
+                    strCve = strCampos(0).Trim
                 Catch ex As Exception
                     strCve = "000"
                 End Try
@@ -739,7 +737,7 @@ Public Class claActBDCnt
                 ' Catch ends the load at that line.
                 strCve = StrDup(3 - Len(strCve), "0") & strCve
                 Try
-                    strNom = strVector(1).Trim
+                    strNom = strCampos(1).Trim
                 Catch ex As Exception
                     strNom = ""
                 End Try
@@ -749,7 +747,7 @@ Public Class claActBDCnt
                     strNom = Mid(strNom, 1, 80)
                 End If
                 Try
-                    strDes = strVector(2).Trim
+                    strDes = strCampos(2).Trim
                 Catch ex As Exception
                     strDes = ""
                 End Try
