@@ -62,7 +62,6 @@ Public Class claActBDCnt
     Dim intMaxBan As Integer = 92
     Dim modstrcnnBDCnt As String
     Dim modstrcnnBDOpe As String
-    Dim bolDllAutVersion As Boolean
     Dim strDllMsg As String
     Dim strPF As String
     Dim strArch As String
@@ -96,8 +95,7 @@ Public Class claActBDCnt
         End Try
         ' The return value is the text of bolError: CStr(False) gives "False" when all 14 flags
         ' are set, and "True" otherwise.
-        bolDllAutVersion = bolError
-        Return CStr(bolDllAutVersion)
+        Return CStr(bolError)
     End Function
     ''' <summary>
     ''' Each numbered block does the same four things. It re-reads CntVersion, tests one character
@@ -238,10 +236,9 @@ Public Class claActBDCnt
             Actualiza_BDCnt()
             strVersion = "ALTER TABLE CntPrm ADD CntPrm_Iva3 decimal (18,4)"
             Actualiza_BDCnt()
-            ' Worked values: CStr(16) becomes '16', and CStr(0) becomes '0', not NULL, because "0"
-            ' is not blank. Only the CntPrm row with key '0001' is set. Other rows keep NULL in
-            ' the four new columns.
-            strVersion = "UPDATE CntPrm SET CntPrm_Iva0 = " & PreparaStr(CStr(16)) & " ,CntPrm_Iva1 = " & PreparaStr(CStr(11)) & " ,CntPrm_Iva2 = " & PreparaStr(CStr(0)) & " ,CntPrm_Iva3 = " & PreparaStr(CStr(0)) & " WHERE CntPrm_Cve = " & PreparaStr("0001")
+            ' "0" is not blank, so it is stored as '0', not NULL. Only the CntPrm row with key
+            ' '0001' is set. Other rows keep NULL in the four new columns.
+            strVersion = "UPDATE CntPrm SET CntPrm_Iva0 = " & PreparaStr("16") & " ,CntPrm_Iva1 = " & PreparaStr("11") & " ,CntPrm_Iva2 = " & PreparaStr("0") & " ,CntPrm_Iva3 = " & PreparaStr("0") & " WHERE CntPrm_Cve = " & PreparaStr("0001")
             Actualiza_BDCnt()
             Mid$(strVector, 5, 1) = "1"
             strVersion = "UPDATE CntVersion SET CntVersion_Vector = " & PreparaStr(strVector)
@@ -328,7 +325,7 @@ Public Class claActBDCnt
             Actualiza_BDCnt()
             strVersion = "CREATE VIEW vwCatCta AS SELECT CntCat.CntCat_Clave AS aCve, CntCat.CntCat_Nombre AS aNom, CntTip.CntTip_Nombre AS aTip, CntNat.CntNat_Nombre AS aNat, LEFT(CntCat.CntCat_Cen, 20) AS aVec, LEFT(CntCat.CntCat_Clave, 1) AS aRub, CntCat.CntCat_Contra AS aContra, CntCat.CntCat_CodAgr AS aCodAgr, CntCat.CntCat_Mon AS aMon FROM CntCat LEFT OUTER JOIN CntTip ON CntCat.CntCat_Tip = CntTip.CntTip_Clave LEFT OUTER JOIN CntNat ON CntCat.CntCat_Nat = CntNat.CntNat_Clave"
             Actualiza_BDCnt()
-            strVersion = "UPDATE CntCat SET CntCat_Mon = " & PreparaStr(CStr(0))
+            strVersion = "UPDATE CntCat SET CntCat_Mon = " & PreparaStr("0")
             Actualiza_BDCnt()
             ' CntCatSat has three columns at this step, which is what Alta_CodigoAgrupador
             ' inserts. The Niv column arrives in step 11.
@@ -849,8 +846,8 @@ Public Class claActBDCnt
         dapVersion.UpdateCommand = New SqlClient.SqlCommand(strVersion, cnnBDCnt)
         strDatos = strVersion
         Actualiza_datosCnt()
-        ' CStr(0) gives "0", which is not blank, so PreparaStr stores '0' rather than NULL.
-        strVersion = "INSERT INTO CntGre VALUES (" & PreparaStr("RESULTADO") & "," & PreparaStr(CStr(0)) & ")"
+        ' "0" is not blank, so PreparaStr stores '0' rather than NULL.
+        strVersion = "INSERT INTO CntGre VALUES (" & PreparaStr("RESULTADO") & "," & PreparaStr("0") & ")"
         dapVersion.InsertCommand = New SqlClient.SqlCommand(strVersion, cnnBDCnt)
         strDatos = strVersion
         Actualiza_datosCnt()
