@@ -896,7 +896,6 @@ Public Class claActBDCnt
         Finally
             cmdDatos.Dispose()
             cnnBDCnt.Close()
-            cmdDatos.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -1095,7 +1094,7 @@ Public Class claActBDCnt
     Private Sub Leer_TipPol()
         Try
             bolExisteTipPol = False
-            strTipPol = "SELECT * FROM" & " CntTipPol WHERE CntTipPol_Clave = " & PreparaStr(strCve)
+            strTipPol = "SELECT * FROM CntTipPol WHERE CntTipPol_Clave = " & PreparaStr(strCve)
             cmdTipPol = New SqlClient.SqlCommand(strTipPol, cnnBDCnt)
             dapTipPol.SelectCommand = New SqlClient.SqlCommand(strTipPol, cnnBDCnt)
             darTipPol = cmdTipPol.ExecuteReader
